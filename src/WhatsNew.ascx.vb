@@ -61,10 +61,11 @@ Public Class WhatsNew
                ' before RowFilter.
                If AddonSettings.CategoryId = -1 Then
                    ' NumberOfItems caps how many rows, newest first, are shown.
-                   dgFiles.DataSource = Common.Globals.ConvertDataReaderToDataTable(Data.DataProvider.Instance().GetEntriesByPortal(PortalId, UserId, False, -1, True, True, True, True, True, False, Thread.CurrentThread.CurrentUICulture.Name, " AND " & AddonSettings.RowFilter, "LastModified DESC"), AddonSettings.NumberOfItems)
+                   dgFiles.DataSource = Common.Globals.ConvertDataReaderToDataTable(Data.DataProvider.Instance().GetEntriesByPortal(PortalId, uid, False, -1, True, True, True, True, True, False, Thread.CurrentThread.CurrentUICulture.Name, " AND " & AddonSettings.RowFilter, "LastModified DESC"), AddonSettings.NumberOfItems)
                Else
-                   dgFiles.DataSource = Common.Globals.ConvertDataReaderToDataTable(Data.DataProvider.Instance().GetEntriesByPortalAndCategory(PortalId, AddonSettings.CategoryId, UserId, False, -1, True, True, True, True, True, False, Thread.CurrentThread.CurrentUICulture.Name, AddonSettings.RowFilter, "LastModified DESC"), AddonSettings.NumberOfItems)
+                   dgFiles.DataSource = Common.Globals.ConvertDataReaderToDataTable(Data.DataProvider.Instance().GetEntriesByPortalAndCategory(PortalId, AddonSettings.CategoryId, uid, False, -1, True, True, True, True, True, False, Thread.CurrentThread.CurrentUICulture.Name, AddonSettings.RowFilter, "LastModified DESC"), AddonSettings.NumberOfItems)
                End If
+               dgFiles.CurrentPageIndex = ViewState("PageIndex")
                dgFiles.DataBind()
 
                ' An empty result hides the grid.
